@@ -6,23 +6,23 @@ Public Class Form1
         Dim versionNumber As Integer = 0
         ' Markers are checked in ascending order and the last one found wins. With 2002.ini and
         ' 2010.ini both present, version 14 is used.
-        Dim _iniFile As String = UCase(Application.StartupPath & "\2002.ini")
+        Dim _iniFile As String = Application.StartupPath & "\2002.ini"
         If System.IO.File.Exists(_iniFile) = True Then
             versionNumber = 10
         End If
-        _iniFile = UCase(Application.StartupPath & "\2003.ini")
+        _iniFile = Application.StartupPath & "\2003.ini"
         If System.IO.File.Exists(_iniFile) = True Then
             versionNumber = 11
         End If
-        _iniFile = UCase(Application.StartupPath & "\2007.ini")
+        _iniFile = Application.StartupPath & "\2007.ini"
         If System.IO.File.Exists(_iniFile) = True Then
             versionNumber = 12
         End If
-        _iniFile = UCase(Application.StartupPath & "\2010.ini")
+        _iniFile = Application.StartupPath & "\2010.ini"
         If System.IO.File.Exists(_iniFile) = True Then
             versionNumber = 14
         End If
-        _iniFile = UCase(Application.StartupPath & "\2013.ini")
+        _iniFile = Application.StartupPath & "\2013.ini"
         If System.IO.File.Exists(_iniFile) = True Then
             versionNumber = 15
         End If
@@ -79,8 +79,8 @@ Public Class Form1
             pathNormal = pathWow64
         End If
         ' The install path is joined directly to MSAccess.exe, so it relies on InstallRoot ending
-        ' in a backslash. The quotes keep spaces in both paths intact.
-        Dim Prog As Process = Process.Start("""" & pathNormal & "MSAccess.exe""", """" & ownName & ".mde""")
+        ' in a backslash. The file name goes as it is; the quotes keep spaces in the .mde path intact.
+        Dim Prog As Process = Process.Start(pathNormal & "MSAccess.exe", """" & ownName & ".mde""")
         ' Load stays blocked until Access closes, and only then does the launcher exit.
         Prog.WaitForExit()
         Application.Exit()
