@@ -80,9 +80,14 @@ Public Class Form1
         End If
         ' The install path is joined directly to MSAccess.exe, so it relies on InstallRoot ending
         ' in a backslash. The file name goes as it is; the quotes keep spaces in the .mde path intact.
-        Dim Prog As Process = Process.Start(pathNormal & "MSAccess.exe", """" & ownName & ".mde""")
-        ' Load stays blocked until Access closes, and only then does the launcher exit.
-        Prog.WaitForExit()
+        Try
+            Dim Prog As Process = Process.Start(pathNormal & "MSAccess.exe", """" & ownName & ".mde""")
+            ' Load stays blocked until Access closes, and only then does the launcher exit.
+            Prog.WaitForExit()
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No Access was found (the path is empty or holds no MSAccess.exe): say so, then exit.
+            MessageBox.Show(pathNormal & "MSAccess.exe: " & ex.Message)
+        End Try
         Application.Exit()
 
     End Sub

@@ -30,6 +30,8 @@ Public Class LauncherTests
     Private Function Run(ByVal exe As String, ByVal arguments As String) As String
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & arguments)
         info.UseShellExecute = False
+        ' Started in its own folder, as a double click starts it, where no MSAccess.exe lies.
+        info.WorkingDirectory = app
         info.RedirectStandardOutput = True
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Path.Combine(root, "registry")
         info.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -69,6 +71,15 @@ Public Class LauncherTests
         Install("access10", 10)
         Dim access14 As String = Install("access14", 14)
         Assert.Equal(Opened(access14), Launch())
+    End Sub
+
+    <Fact>
+    Public Sub SaysSoAndExitsWhenNoAccessIsInstalled()
+        ' xdotool plays the user who clicks OK on the launcher's message box; timeout ends it if none comes.
+        Using clicker As Process = Process.Start("timeout", "60 xdotool search --sync --onlyvisible --name ^OK$ mousemove --window %1 5 5 click 1")
+            Assert.Equal("", Launch())
+            Assert.True(clicker.WaitForExit(10000), "no message box was shown")
+        End Using
     End Sub
 
 End Class
