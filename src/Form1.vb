@@ -27,7 +27,7 @@ Public Class Form1
             versionNumber = 15
         End If
         Dim pathNormal As String = ""
-        Dim pathWow64 As String = ""
+        Dim pathNative As String = ""
         Dim pathx86 As String = ""
 
         ' Without a marker the registry is probed for 10, then 14, 12 and 11. Version 15 is never
@@ -35,35 +35,35 @@ Public Class Form1
         If versionNumber = 0 Then
             ' in case of emergency set 2002
             versionNumber = 10
-            pathWow64 = Microsoft.Win32.Registry.GetValue _
+            pathNative = Microsoft.Win32.Registry.GetValue _
             ("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             pathx86 = Microsoft.Win32.Registry.GetValue _
             ("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             ' A missing key makes GetValue return Nothing, which VB's = treats as equal to "", so
             ' both cases move on to the next version.
-            If pathWow64 = "" And pathx86 = "" Then
+            If pathNative = "" And pathx86 = "" Then
                 versionNumber = 14
-                pathWow64 = Microsoft.Win32.Registry.GetValue _
+                pathNative = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
                 pathx86 = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             End If
-            If pathWow64 = "" And pathx86 = "" Then
+            If pathNative = "" And pathx86 = "" Then
                 versionNumber = 12
-                pathWow64 = Microsoft.Win32.Registry.GetValue _
+                pathNative = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
                 pathx86 = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             End If
-            If pathWow64 = "" And pathx86 = "" Then
+            If pathNative = "" And pathx86 = "" Then
                 versionNumber = 11
-                pathWow64 = Microsoft.Win32.Registry.GetValue _
+                pathNative = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
                 pathx86 = Microsoft.Win32.Registry.GetValue _
                 ("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             End If
         Else
-            pathWow64 = Microsoft.Win32.Registry.GetValue _
+            pathNative = Microsoft.Win32.Registry.GetValue _
            ("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
             pathx86 = Microsoft.Win32.Registry.GetValue _
            ("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Microsoft\Office\" & versionNumber & ".0\Access\InstallRoot", "Path", "")
@@ -76,7 +76,7 @@ Public Class Form1
         ' The Wow6432Node path wins when both are set.
         pathNormal = pathx86
         If pathNormal = "" Then
-            pathNormal = pathWow64
+            pathNormal = pathNative
         End If
         ' The install path is joined directly to MSAccess.exe, so it relies on InstallRoot ending
         ' in a backslash. The file name goes as it is; the quotes keep spaces in the .mde path intact.
